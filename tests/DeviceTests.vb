@@ -83,10 +83,7 @@ Public Class DeviceTests
     <Fact>
     Public Sub CloseCancelsTheUpdateAndCloses()
         Attach(Go)
-        Using Server As New UpdateServer(), Form As Form1 = Start()
-            Form.btnDeviceSearch.PerformClick()
-            Form.BtnDownload.PerformClick()
-            WaitFor(Function() Form.BtnUpdateFlashUpdate.Enabled)
+        Using Server As New UpdateServer(), Form As Form1 = Downloaded(Start())
             Dim TmpPath As String = Field(Of String)(Form, "UpdateTmpPath")
             Form.btnClose.PerformClick()
             Assert.False(Directory.Exists(TmpPath))

@@ -75,6 +75,14 @@ Public Module Harness
         Return Form
     End Function
 
+    ''' <summary>Searches, then downloads the update for the headset found, as the user does.</summary>
+    Public Function Downloaded(Form As Form1) As Form1
+        Form.btnDeviceSearch.PerformClick()
+        Form.BtnDownload.PerformClick()
+        WaitFor(Function() Form.BtnUpdateFlashUpdate.Enabled)
+        Return Form
+    End Function
+
     ''' <summary>Reads, or with a value sets, one of Form1's private fields.</summary>
     Public Function Field(Of T)(Form As Form1, Name As String, Optional Value As Object = Nothing) As T
         Dim Info As FieldInfo = GetType(Form1).GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance)

@@ -2,13 +2,6 @@ Imports System.IO
 
 Public Class UpdateTests
 
-    Private Shared Function Downloaded(Form As Form1) As Form1
-        Form.btnDeviceSearch.PerformClick()
-        Form.BtnDownload.PerformClick()
-        WaitFor(Function() Form.BtnUpdateFlashUpdate.Enabled)
-        Return Form
-    End Function
-
     <Fact>
     Public Sub DownloadFetchesAndUnpacksTheUpdate()
         Attach(Go)
