@@ -38,7 +38,7 @@ Public Class Form1
             Dim Options As String = Command.Split(" "c)(0)
             Select Case Options
                 Case "reboot"
-                    Shell("cmd /c adb reboot", AppWinStyle.MinimizedNoFocus, True, -1)
+                    Shell("cmd /c adb -s " & DeviceList(CmbDeviceBox.SelectedIndex).ID & " reboot", AppWinStyle.MinimizedNoFocus, True, -1)
                 Case "devices"                                      ' Find all devices
                     Dim adbProcess As New Process()
                     Dim adbProcessInfo As New ProcessStartInfo() With {
@@ -192,7 +192,7 @@ Public Class Form1
         Dim adbProcess As New Process()
         Dim adbProcessInfo As New ProcessStartInfo() With {
                 .FileName = "cmd.exe",
-                .Arguments = "/c adb get-serialno",
+                .Arguments = "/c adb -s " & ID & " get-serialno",
                 .CreateNoWindow = True,
                 .UseShellExecute = False,
                 .RedirectStandardOutput = True,
@@ -306,8 +306,9 @@ Public Class Form1
         Try
             ' :x somehow I seem not to be able to catch the file not found and  unauthorized error
             ' so I need to do this ugly way to detect if the known errors appeared
-            If DirectCast(DirectCast(e.Error, WebException).Response, HttpWebResponse).StatusCode = HttpStatusCode.NotFound Then
-                WC.CancelAsync()
+            If DirectCast(DirectCast(e.Error, WebException).Response, HttpWebResponse).StatusCode <> HttpStatusCode.OK Then
+                CancelUpdate()
+                MsgBox("Unable to download/unzip Update File - please check your Internet Connection!", "Error", Err:=True)
             End If
         Catch checkEx As Exception
             Try
@@ -367,7 +368,7 @@ Public Class Form1
         End If
     End Function
 
-    Public Function FormatBytes(BytesCaller As ULong) As String
+    Public Function FormatBytes(BytesCaller As Long) As String
         Try
             Select Case BytesCaller
                 Case >= 1099511627776UL
@@ -461,10 +462,10 @@ Public Class Form1
             Logger("Error flashing device", False)
             SetEnabled(BtnUpdateFlashUpdate, True)
             SetFlash(BtnUpdateFlashUpdate, True)
-            JsonStatus = JSON_UpdateURL("error").ToString
+            JsonStatus = JSON_UpdateURL("error")?.ToString
             MsgBox("Error flashing device", "ZenroVia Updater", Err:=True)
         Else
-            JsonStatus = JSON_UpdateURL("ok").ToString
+            JsonStatus = JSON_UpdateURL("ok")?.ToString
             Logger("Device flashed sucessfully", False)
             SetEnabled(btnDeviceReboot, True)
             SetEnabled(BtnUpdateFlashUpdate, False)
@@ -478,7 +479,11 @@ Public Class Form1
 
         End If
 
-        WC_Finished.DownloadString(JsonStatus)
+        Try
+            WC_Finished.DownloadString(JsonStatus)
+        Catch ex As Exception
+            Logger("Error reporting update status", False)
+        End Try
     End Sub
 
 #End Region

@@ -31,12 +31,12 @@ Public Module Harness
         Private ReadOnly Server As Process
         Private ReadOnly Output As New List(Of String)
 
-        Public Sub New(Optional Update As String = Nothing)
+        Public Sub New(Optional Update As String = Nothing, Optional Unsized As Boolean = False)
             Dim Listener As New TcpListener(IPAddress.Loopback, 0)
             Listener.Start()
             Dim Port As Integer = CType(Listener.LocalEndpoint, IPEndPoint).Port
             Listener.Stop()
-            Dim Info As New ProcessStartInfo("python3", """" & Path.Combine(Stubs, "update-server") & """ " & Port & If(Update Is Nothing, "", " """ & Update & """")) With {
+            Dim Info As New ProcessStartInfo("python3", """" & Path.Combine(Stubs, "update-server") & """ " & Port & If(Update Is Nothing, "", " """ & Update & """") & If(Unsized, " unsized", "")) With {
                 .UseShellExecute = False, .RedirectStandardOutput = True}
             Server = Process.Start(Info)
             AddHandler Server.OutputDataReceived, Sub(s, e) If e.Data IsNot Nothing Then SyncLock Output : Output.Add(e.Data) : End SyncLock

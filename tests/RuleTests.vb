@@ -34,8 +34,8 @@ Public Class RuleTests
     <Theory>
     <InlineData(True, Go)>
     <InlineData(False)>
-    <InlineData(False, Go, Phone)>
-    Public Sub CheckDeviceOnlineFindsTheOneHeadset(Expected As Boolean, ParamArray Devices As String())
+    <InlineData(True, Go, Phone)>
+    Public Sub CheckDeviceOnlineFindsTheHeadset(Expected As Boolean, ParamArray Devices As String())
         Attach(Devices)
         Using Form As New Form1()
             Assert.Equal(Expected, CallPrivate(Form, "CheckDeviceOnline", "1KWPH8A0G10377"))

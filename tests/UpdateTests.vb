@@ -19,6 +19,20 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Public Sub DownloadOfUnknownSizeShowsWhatArrived()
+        Attach(Go)
+        Using Server As New UpdateServer(Path.Combine(Stubs, "update"), Unsized:=True), Form As Form1 = Start()
+            Dim Shown As New List(Of String)
+            Form.btnDeviceSearch.PerformClick()
+            Form.BtnDownload.PerformClick()
+            AddHandler Field(Of Net.WebClient)(Form, "_WC").DownloadProgressChanged, Sub() Shown.Add(Form.LblUpdateProgress2.Text)
+            WaitFor(Function() Form.BtnUpdateFlashUpdate.Enabled)
+            Dim Size As String = Form.FormatBytes(New FileInfo(Field(Of String)(Form, "UpdateTmpFile")).Length)
+            Assert.Contains(Size & " / ", Shown)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DownloadWithoutAnUpdateSaysSo()
         Attach(Go)
         Using Server As New UpdateServer(Path.Combine(Path.GetTempPath(), "no-update")), Form As Form1 = Start()
@@ -45,6 +59,19 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Public Sub DownloadThatIsNotFoundResets()
+        Attach(Go)
+        Using Server As New UpdateServer(), Form As Form1 = Start()
+            Form.btnDeviceSearch.PerformClick()
+            Field(Of Object)(Form, "JSON_UpdateURL", Newtonsoft.Json.Linq.JObject.Parse("{""url"": ""http://updates.example/vr-offline/1KWPH8A0G10377/missing.zip""}"))
+            Dim Box = AnswerBox(Form, DialogResult.OK, Sub() CallPrivate(Form, "PrepareDownload"))
+            Assert.StartsWith("Unable to download/unzip Update File", Box.Text)
+            Assert.False(Directory.Exists(Field(Of String)(Form, "UpdateTmpPath")))
+            Assert.True(Form.btnDeviceSearch.Enabled And Form.BtnDownload.Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CancelStopsTheDownloadAndResets()
         Attach(Go)
         Dim Large As String = Path.GetTempFileName()
@@ -64,7 +91,7 @@ Public Class UpdateTests
 
     <Fact>
     Public Sub FlashPushesTheUpdateReportsAndReboots()
-        Dim Home As String = Attach(Go)
+        Dim Home As String = Attach(Go, Phone)
         Using Server As New UpdateServer(), Form As Form1 = Downloaded(Start())
             Dim Box = AnswerBox(Form, DialogResult.Yes, AddressOf Form.BtnUpdateFlashUpdate.PerformClick)
             Assert.Equal("Update Done - Reboot Device Now?", Box.Text)
@@ -74,6 +101,18 @@ Public Class UpdateTests
             Assert.Contains("Device flashed sucessfully", Log(Form))
             Assert.Equal({"1KWPH8A0G10377"}, File.ReadAllLines(Path.Combine(Home, "reboots")))
             Assert.True(Form.btnDeviceSearch.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FlashWithTheServerGoneStillFinishes()
+        Attach(Go)
+        Dim Server As New UpdateServer()
+        Using Form As Form1 = Downloaded(Start())
+            Server.Dispose()
+            Dim Box = AnswerBox(Form, DialogResult.No, AddressOf Form.BtnUpdateFlashUpdate.PerformClick)
+            Assert.Equal("Update Done - Reboot Device Now?", Box.Text)
+            WaitFor(Function() Log(Form).Contains("Error reporting update status"))
         End Using
     End Sub
 
