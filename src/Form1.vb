@@ -53,12 +53,12 @@ Public Class Form1
                     adbProcess.EnableRaisingEvents = True
                     adbProcess.StartInfo = adbProcessInfo
                     adbProcess.Start()
-                    Dim stdout As String = adbProcess.StandardError.ReadToEnd
-                    Dim stdErr As String = adbProcess.StandardOutput.ReadToEnd
+                    Dim stdErr As String = adbProcess.StandardError.ReadToEnd
+                    Dim stdout As String = adbProcess.StandardOutput.ReadToEnd
                     adbProcess.WaitForExit()
 
                     If adbProcess.ExitCode = 0 Then
-                        Return GetSerial(stdErr)
+                        Return GetSerial(stdout)
                     Else
                         Return adbProcess.ExitCode * -1
                     End If
@@ -202,12 +202,12 @@ Public Class Form1
         adbProcess.EnableRaisingEvents = True
         adbProcess.StartInfo = adbProcessInfo
         adbProcess.Start()
-        Dim stdout As String = adbProcess.StandardError.ReadToEnd
-        Dim stdErr As String = adbProcess.StandardOutput.ReadToEnd
+        Dim stdErr As String = adbProcess.StandardError.ReadToEnd
+        Dim stdout As String = adbProcess.StandardOutput.ReadToEnd
         adbProcess.WaitForExit()
 
         If adbProcess.ExitCode = 0 Then
-            Dim lines() As String = stdErr.Split(vbCr(0))
+            Dim lines() As String = stdout.Split(vbCr(0))
             For i As Integer = 0 To lines.Length - 1
                 If lines(i).ToLower = ID.ToLower Then
                     Return True
