@@ -94,9 +94,8 @@ Public Class Form1
                 Try
                     Dim dev As New Devices()
 
-                    Regex.Split(Lines(i), "\s+")
                     Dim descr As New List(Of String)(Regex.Split(Lines(i), "\s+"))
-                    dev.ID = descr(0).ToString
+                    dev.ID = descr(0)
                     descr.RemoveRange(0, 2)
 
                     For Each p As String In descr
