@@ -406,8 +406,6 @@ Public Class Form1
             Dim dst As String = My.Computer.FileSystem.ReadAllText(UpdateUnzipDir & "\sdURL.txt")
 
             Dim serial As String = DeviceList(CmbDeviceBox.SelectedIndex).ID
-            Dim parm As String = "-s " & serial & " push " & src & " " & dst
-            Dim cmd As String = "cmd /c adb " & parm
             FlashUpdateThread(serial, src, dst)
 
         Else
