@@ -4,7 +4,7 @@ Public Class Delegates
     Private Delegate Sub ClearTextBoxDelegate(ByVal TB As TextBox)
     Private Delegate Sub LabelDelegate(ByVal LB As Label, ByVal txt As String)
     Private Delegate Sub ProgressBarDelegate(ByVal PB As ProgressBar, ByVal e As System.Net.DownloadProgressChangedEventArgs)
-    Private Delegate Sub ProgressBarDelegate2(ByVal PB As ProgressBar, ByVal value As Integer)
+    Private Delegate Sub ProgressBarValueDelegate(ByVal PB As ProgressBar, ByVal value As Integer)
     Private Delegate Sub SetEnabledDelegate(ByVal obj As Object, ByVal Enabled As Boolean)
     Private Delegate Sub SetFlashDelegate(ByVal obj As FlashingButton, ByVal Enabled As Boolean)
     Private Delegate Sub SetVisibleDelegate(ByVal obj As Object, ByVal Visible As Boolean)
@@ -78,7 +78,7 @@ Public Class Delegates
         ' calling thread to the thread ID of the creating thread.
         ' If these threads are different, it returns true.
         If PB.InvokeRequired Then
-            Dim del As New ProgressBarDelegate2(AddressOf ProgressBar)
+            Dim del As New ProgressBarValueDelegate(AddressOf ProgressBar)
             PB.Invoke(del, New Object() {PB, value})
         Else
 
