@@ -5,14 +5,14 @@ Imports System.Threading
 Public Class RuleTests
 
     <Theory>
-    <InlineData(0UL, "0.00 bytes")>
-    <InlineData(1023UL, "1,023.00 bytes")>
-    <InlineData(1024UL, "1.00 KB")>
-    <InlineData(1048575UL, "1,024.00 KB")>
-    <InlineData(1048576UL, "1.00 MB")>
-    <InlineData(1610612736UL, "1.50 GB")>
-    <InlineData(1099511627776UL, "1.00 TB")>
-    Public Sub FormatBytesPicksTheUnit(Bytes As ULong, Expected As String)
+    <InlineData(0L, "0.00 bytes")>
+    <InlineData(1023L, "1,023.00 bytes")>
+    <InlineData(1024L, "1.00 KB")>
+    <InlineData(1048575L, "1,024.00 KB")>
+    <InlineData(1048576L, "1.00 MB")>
+    <InlineData(1610612736L, "1.50 GB")>
+    <InlineData(1099511627776L, "1.00 TB")>
+    Public Sub FormatBytesPicksTheUnit(Bytes As Long, Expected As String)
         Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("en-US")
         Using Form As New Form1()
             Assert.Equal(Expected, Form.FormatBytes(Bytes))

@@ -12,7 +12,7 @@ Public Class UpdateTests
             Assert.Contains("Download complete...", Log(Form))
             Assert.Equal(100, Form.ProgressBar1.Value)
             Assert.Equal("100 %", Form.LblUpdateDownloadProgress.Text)
-            Dim Size As String = Form.FormatBytes(CULng(New FileInfo(Field(Of String)(Form, "UpdateTmpFile")).Length))
+            Dim Size As String = Form.FormatBytes(New FileInfo(Field(Of String)(Form, "UpdateTmpFile")).Length)
             Assert.Equal(Size & " / " & Size, Form.LblUpdateProgress2.Text)
             WaitFor(Function() Form.BtnUpdateFlashUpdate.BackColor = Color.GreenYellow)
         End Using
